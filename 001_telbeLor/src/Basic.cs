@@ -2,7 +2,7 @@ using System;
 
 namespace telbeLor
 {
-	public class Basic
+	public partial class Basic
 	{
 		public static int[,] MedianFilter(int[,] iSrc, int iWindow)
 		{
@@ -69,70 +69,6 @@ namespace telbeLor
 		
 			// This divides by n-1, the sample form, so one value yields 0/0.
 			return Math.Sqrt(dSum2/(oA.Length - 1));
-		}
-
-		public unsafe static double Sum(double[] oA)
-		{
-			int i;
-			double dRet = 0.0f;
-
-			fixed(double* pA = &oA[0])
-			{
-				double* current = pA;
-				for(i = 0; i < oA.Length; i++)
-				{
-						dRet += *current;
-						current++;
-				}
-			}
-			return dRet;
-		}
-
-		public unsafe static double Range(double[] oA)
-		{
-			double dMin, dMax;
-			int i;
-
-			fixed(double* pA = &oA[0])
-			{
-				double* current = pA;
-				// Min and max start at the first element, so the first loop pass changes nothing.
-				dMin = *current;
-				dMax = *current;
-
-				for(i = 0; i < oA.Length; i++)
-				{
-						if( *current < dMin) dMin = *current;
-						if( *current > dMax) dMax = *current;
-
-						current++;
-				}
-			}
-			
-			return Math.Abs(dMax - dMin);
-		}
-
-		public unsafe static double Range(double[] oA, ref double dMin, ref double dMax)
-		{
-			int i;
-
-			fixed(double* pA = &oA[0])
-			{
-				double* current = pA;
-				dMin = *current;
-				dMax = *current;
-
-				for(i = 0; i < oA.Length; i++)
-				{
-						if( *current < dMin) dMin = *current;
-						if( *current > dMax) dMax = *current;
-
-						current++;
-				}
-
-			}
-			
-			return Math.Abs(dMax - dMin);
 		}
 
 		public static void QuickSort(int[] oAt)

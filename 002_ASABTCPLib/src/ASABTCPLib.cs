@@ -105,6 +105,40 @@ namespace ASABTCPLib
 	
 		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(-552), PreserveSig]
 		public virtual extern void AboutBox();
+
+		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
+		public virtual extern void add_Complete(_DAsabtcpEvents_CompleteEventHandler dCompleteDelegate);
+
+		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
+		public virtual extern void remove_Complete(_DAsabtcpEvents_CompleteEventHandler dCompleteDelegate);
+
+		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
+		public virtual extern void add_UnsolicitedMessage(_DAsabtcpEvents_UnsolicitedMessageEventHandler dUnsolicitedMessageDelegate);
+
+		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
+		public virtual extern void remove_UnsolicitedMessage(_DAsabtcpEvents_UnsolicitedMessageEventHandler dUnsolicitedMessageDelegate);
+	}
+
+	/// <summary>
+	/// The control as callers name it: its dispatch interface and its events, created as
+	/// AsabtcpClass.
+	/// </summary>
+	[Guid("8657A306-CA03-11D4-80DA-0050DA2CCA1A"), ComImport, CoClass(typeof(AsabtcpClass))]
+	public interface Asabtcp : _DAsabtcp, _DAsabtcpEvents_Event
+	{
+	}
+
+	/// <summary>
+	/// The control's events as add_ and remove_ pairs, served by _DAsabtcpEvents_EventProvider.
+	/// </summary>
+	[ComEventInterface(typeof(_DAsabtcpEvents), typeof(_DAsabtcpEvents_EventProvider)), ComVisible(false)]
+	[TypeLibType(TypeLibTypeFlags.FHidden)]
+	public interface _DAsabtcpEvents_Event
+	{
+		void add_Complete(_DAsabtcpEvents_CompleteEventHandler dCompleteDelegate);
+		void remove_Complete(_DAsabtcpEvents_CompleteEventHandler dCompleteDelegate);
+		void add_UnsolicitedMessage(_DAsabtcpEvents_UnsolicitedMessageEventHandler dUnsolicitedMessageDelegate);
+		void remove_UnsolicitedMessage(_DAsabtcpEvents_UnsolicitedMessageEventHandler dUnsolicitedMessageDelegate);
 	}
 
 	/// <summary>
@@ -446,6 +480,32 @@ namespace ASABTCPLib
 		{
 			Cleanup();
 			System.GC.SuppressFinalize(this);
+		}
+
+		/// <summary>
+		/// Unadvises every helper, releases the connection point and drops the list, so the next
+		/// add calls Init again.
+		/// </summary>
+		public void Cleanup()
+		{
+			lock(this)
+			{
+				if (m_ConnectionPoint != null)
+				{
+					UCOMIConnectionPoint connectionPoint = m_ConnectionPoint;
+
+					foreach (_DAsabtcpEvents_SinkHelper helper in m_aEventSinkHelpers)
+					{
+						connectionPoint.Unadvise(helper.m_dwCookie);
+					}
+
+					// The provider is reset before the release, so it starts afresh even if the
+					// release fails.
+					m_ConnectionPoint = null;
+					m_aEventSinkHelpers = null;
+					System.Runtime.InteropServices.Marshal.ReleaseComObject(connectionPoint);
+				}
+			}
 		}
 	}
 }

@@ -31,31 +31,25 @@ Public Class Segmenter
             Next
         Next
     End Sub
+    ''' <summary>
+    ''' Returns the regions of a colour map such as Map leaves in dU, found by the connected
+    ''' components pass of IntensityMap.Regionalize. Each pixel weighs 1, so a region's centre is
+    ''' the mean of its pixels and its Strength equals its Count.
+    ''' </summary>
     Public Function Segment(ByVal dColor(,) As Double) As Collection
         'Segmentation only of the specified colors in the vector using a simple connected components pass
         Dim iColor As Integer
         Dim iX, iY As Integer
-        Dim [iN] As Integer
-        Dim dNeighbors() As Double
+        Dim iLabels(,) As Integer = New Integer(dColor.GetUpperBound(0), dColor.GetUpperBound(1)) {}
         iColor = Colors.Count
         Dim dSegs(,) As Double = New Double(dColor.GetUpperBound(0), dColor.GetUpperBound(1)) {}
         For iX = 0 To dColor.GetUpperBound(0)
             For iY = 0 To dColor.GetUpperBound(1)
-                If dColor(iX, iY) > 0 Then
-                    'Check all the neighbors for a color similar to the current one
-                    dNeighbors = getNeighbors(dColor, iX, iY)
-                    For [iN] = 0 To dNeighbors.Length - 1
-                        If dNeighbors([iN]) = dColor(iX, iY) Then
-
-                        End If
-                    Next
-                    If [iN] = dNeighbors.Length Then
-
-                    End If
-
-                End If
+                iLabels(iX, iY) = CInt(dColor(iX, iY))
+                dSegs(iX, iY) = 1
             Next
         Next
+        Return New IntensityMap(dColor.GetLength(0), dColor.GetLength(1)).Regionalize(iColor, iLabels, dSegs)
     End Function
     ''' <summary>
     ''' Collects the 4-connected neighbours of (iX, iY) in the order x-1, x+1, y-1, y+1. Neighbours

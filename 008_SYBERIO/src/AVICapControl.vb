@@ -75,7 +75,7 @@ Imports LANLAVIO
 
    'This is needed to send message to the CreateWindow... so we will get data from it.
    Private Declare Function SendMessage Lib "user32" Alias "SendMessageA" _
-      (ByVal iHWnd As Integer, ByVal iMsg As Integer, ByVal iParam As Integer, ByVal lParam As Object) As Integer
+      (ByVal iHWnd As Integer, ByVal iMsg As Integer, ByVal iParam As Integer, ByVal lParam As Integer) As Integer
 
    'Variant used in readiing the capStatusCallback
    Private Declare Function SendMessage Lib "user32" Alias "SendMessageA" _
@@ -690,7 +690,7 @@ Imports LANLAVIO
          If Active Then Handlers.State.Change(ID, selreLin.State.Nominal, Color.DarkGreen, "Camera is active and transmitting images.")
       End If
    End Sub
-   Private Sub pctCamera_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+   Private Sub pctCamera_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pctAVI.Click
       If Active Then
          Disconnect()
       Else

@@ -2,7 +2,6 @@
 
 using System;
 using telbeLor;
-using jalvaVia;
 #endregion
 namespace prilaNex
 {
@@ -13,7 +12,7 @@ namespace prilaNex
     {
         #region DLL Definitions
         /// <summary>
-        /// Declared but never read in this class.
+        /// One full turn in radians, the angle step of FFT.
         /// </summary>
         private const double cAngle = 6.2831853071795862000; //= 2.0*Math.PI
         #endregion
@@ -31,5 +30,28 @@ namespace prilaNex
 		{
 		}
 		#endregion
+
+        #region Protected Methods
+
+        /// <summary>
+        /// Forward transform of a real series, unscaled: X[k] = sum of x[n] * e^(-i 2 pi k n / N),
+        /// one real and one imaginary value per input value.
+        /// </summary>
+        protected void FFT(double[] dInput, out double[] dReal, out double[] dImag)
+        {
+            int iN = dInput.Length;
+            dReal = new double[iN];
+            dImag = new double[iN];
+            for (int k = 0; k < iN; k++)
+            {
+                for (int n = 0; n < iN; n++)
+                {
+                    double dArg = cAngle * ((long)k * n % iN) / iN;
+                    dReal[k] += dInput[n] * Math.Cos(dArg);
+                    dImag[k] -= dInput[n] * Math.Sin(dArg);
+                }
+            }
+        }
+        #endregion
     }
 }

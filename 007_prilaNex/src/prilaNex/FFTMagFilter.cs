@@ -2,7 +2,6 @@
 
 using System;
 using telbeLor;
-using jalvaVia;
 #endregion
 namespace prilaNex
 {
@@ -39,8 +38,7 @@ namespace prilaNex
             double[] dmSrc_r, dmSrc_i;
             int iLength = dmSrc.Length;
 
-            // The split into real and imaginary arrays is done by FFT, which is not part of this
-            // class.
+            // FFT, inherited from FFTFilter, splits the spectrum into real and imaginary arrays.
             FFT(dmSrc, out dmSrc_r, out dmSrc_i);
 
             dmSrc = FFTMag(dmSrc_r, dmSrc_i);
@@ -71,7 +69,7 @@ namespace prilaNex
             fixed (double* p = &dReal[0], p2 = &dImag[0], pO = &dOut[0])
             {
                 // The DC term is kept apart in this property, and output bin 0 is forced to 0.
-                DC = *p / (dReal.Length - 1);
+                DC = *p / dReal.Length;
 
                 pOut = pO;
                 pReal = p + 1;

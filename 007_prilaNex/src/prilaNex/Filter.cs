@@ -119,13 +119,13 @@ namespace prilaNex
 		/// <summary>
 		/// The returned array is the internal buffer, not a fresh copy.
 		/// </summary>
-		public double[] Process(double[] dInput)
+		public virtual double[] Process(double[] dInput)
 		{
 			setSource(dInput);
 			Process();
 			return dmSrc;
 		}
-		public double Process()
+		public virtual double Process()
 		{
 			return 1;
 		}

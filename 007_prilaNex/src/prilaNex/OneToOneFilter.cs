@@ -1,7 +1,6 @@
 #region using statements
 
 using telbeLor;
-using jalvaVia;
 #endregion
 
 namespace prilaNex

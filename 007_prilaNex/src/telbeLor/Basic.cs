@@ -12,7 +12,7 @@ namespace telbeLor
 	/// <summary>
 	/// Methods exposing various very basic mathematical functions
 	/// </summary>
-	public class Basic
+	public partial class Basic
 	{
 
 		#region Methods

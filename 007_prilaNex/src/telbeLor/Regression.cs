@@ -1,7 +1,6 @@
 #region using statements
 
 using System;
-using quaroLix;
 #endregion
 
 namespace telbeLor
