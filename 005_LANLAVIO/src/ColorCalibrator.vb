@@ -93,6 +93,10 @@ Public Class ColorCalibrator
         rTn += "StDev:  (" & Format(Basic.StandardDeviation(yUp), "0.00") _
         & ", " & Format(Basic.StandardDeviation(sUp), "0.00") _
         & ", " & Format(Basic.StandardDeviation(brUp), "0.00") & ")" & vbNewLine
+        ' The median is the middle of each channel once sorted.
+        Basic.QuickSort(yUp)
+        Basic.QuickSort(sUp)
+        Basic.QuickSort(brUp)
         rTn += "Median: (" & Format(yUp(cArea \ 2), "0.00") _
         & ", " & Format(sUp(cArea \ 2), "0.00") _
         & ", " & Format(brUp(cArea \ 2), "0.00") & ")" & vbNewLine
