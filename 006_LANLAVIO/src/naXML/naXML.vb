@@ -383,6 +383,9 @@ Namespace naXML
             End Get
             Set(ByVal sValue As String)
                 MyBase.Text = sValue
+                ' The base initializer sets Text before the constructor has made the parameters,
+                ' which start with that same empty text.
+                If Me.Min Is Nothing Then Exit Property
                 Me.Min.Text = sValue : Me.Max.Text = sValue
                 Me.Units.Text = sValue
             End Set
