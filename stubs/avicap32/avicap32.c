@@ -3,7 +3,8 @@
  * that AVICapControl makes. There is no camera here: it lists one driver at index 0, makes
  * capture window handles, connects them to driver 0 only and accepts the preview, scale, rate
  * and dialog messages and the callback registrations, which it never calls. The build compiles
- * this one source into libavicap32.so and libuser32.so, where Mono finds both libraries.
+ * this one source into libavicap32.so and links libuser32.so to it, so that Mono finds both
+ * names and they share one table of windows.
  */
 #include <stdint.h>
 #include <stdio.h>

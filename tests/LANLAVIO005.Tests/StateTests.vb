@@ -1,34 +1,6 @@
 Imports LANLAVIO.selreLin
 
 Public Class StateTests
-    ''' <summary>
-    ''' Counts the transitions that reach it and keeps the debug text.
-    ''' </summary>
-    Private Class Recorder
-        Implements iHandler
-        Private WithEvents omState As New State
-        Public Edges, Levels As Integer
-        Public Texts As New List(Of String)
-
-        Public ReadOnly Property State() As State Implements iHandler.State
-            Get
-                Return omState
-            End Get
-        End Property
-
-        Public Sub debugText(ByVal sText As String) Implements iHandler.debugText
-            Texts.Add(sText)
-        End Sub
-
-        Private Sub OnEdge(ByVal oSender As Object, ByVal eArgs As EventArgs) Handles omState.EdgeTransition
-            Edges += 1
-        End Sub
-
-        Private Sub OnLevel(ByVal oSender As Object, ByVal eArgs As EventArgs) Handles omState.LevelTransition
-            Levels += 1
-        End Sub
-    End Class
-
     <Fact>
     Public Sub ChangesPassThroughNestedCollections()
         Dim outer As New HandlerCollection, inner As New HandlerCollection, rec As New Recorder
