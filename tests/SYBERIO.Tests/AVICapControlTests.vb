@@ -23,13 +23,6 @@ Public Class AVICapControlTests
         frm.Dispose()
     End Sub
 
-    Private Shared Sub Pump(ByVal iMilliseconds As Integer)
-        Dim tEnd As Date = Now.AddMilliseconds(iMilliseconds)
-        While Now < tEnd
-            Application.DoEvents()
-        End While
-    End Sub
-
     <Fact>
     Public Sub ListsTheDriverAndRefusesAnUnknownOne()
         Dim oDevices As Hashtable = cap.Devices()

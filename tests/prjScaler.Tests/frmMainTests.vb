@@ -16,10 +16,7 @@ Public Class frmMainTests
     Private Shared Function ShowForm() As frmMain
         Dim frm As New frmMain
         frm.Show()
-        Dim tEnd As Date = Now.AddMilliseconds(500)
-        While Now < tEnd
-            Application.DoEvents()
-        End While
+        Pump(500)
         Return frm
     End Function
 
