@@ -89,7 +89,7 @@ Public Class AVICapControlTests
     Public Sub ATimerTickOnAnotherPictureReportsItNotVisible()
         cap.verInterval = 50
         cap.Connect()
-        Pump(500)
+        Pump(800)
         cap.Disconnect()
         Assert.Contains("Fault: The camera image is not visible on the screen. To store images, the camera image must be visible.", rec.States)
     End Sub

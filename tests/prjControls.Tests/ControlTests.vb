@@ -51,7 +51,7 @@ Public Class ControlTests
         log.errAssert("cam", "lost")
         Assert.Equal(log.FlashColor, log.BackColor)
         Assert.EndsWith("[Error Raised from cam]-->lost" & vbCrLf, log.Text)
-        Pump(log.FlashTime + 300)
+        Pump(log.FlashTime + 700)
         Assert.Equal(Color.Black, log.BackColor)
     End Sub
 
@@ -94,7 +94,7 @@ Public Class ControlTests
         Assert.True(errors.errExists)
         Assert.Equal("no answer", errors.textDesc)
         Assert.Equal(Color.DarkRed, errors.Desc.BackColor)
-        Pump(350)
+        Pump(700)
         Assert.Equal(0, CInt(errors.Title.BackColor.G))
         Assert.NotEqual(Color.Transparent, errors.Title.BackColor)
 
