@@ -16,7 +16,7 @@ namespace MccDaq
 
 	public class ErrorInfo
 	{
-		public const int NoErrors = 0, BadBoard = 1, BadMemHandle = 2;
+		internal const int NoErrors = 0, BadBoard = 1, BadMemHandle = 2;
 		private readonly int imValue;
 		private readonly string smMessage;
 
@@ -62,8 +62,10 @@ namespace MccDaq
 
 		public ErrorInfo AIn(int iChannel, Range oRange, out short iDataValue)
 		{
-			Wires.TryGetValue(iChannel, out iDataValue);
-			return Check();
+			ErrorInfo eStatus = Check();
+			iDataValue = 0;
+			if (eStatus.Value == ErrorInfo.NoErrors) Wires.TryGetValue(iChannel, out iDataValue);
+			return eStatus;
 		}
 
 		/// <summary>
