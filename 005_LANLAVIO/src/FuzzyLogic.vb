@@ -13,10 +13,8 @@ Public Class FuzzyColor
     Public V As New FuzzyDouble
     Public Deviation As Double = 16.0
     Public Sub New(ByVal iID As Integer, ByVal sName As String, ByVal dY As Double, ByVal dU As Double, ByVal dV As Double, Optional ByVal dDeviation As Double = 16.0)
-        ID = iID
-        Name = sName
+        Me.New(iID, sName, dDeviation)
         SetColor(dY, dU, dV)
-        Deviation = dDeviation
     End Sub
     Public Sub New(ByVal iID As Integer, ByVal sName As String, ByVal dDeviation As Double)
         ID = iID
