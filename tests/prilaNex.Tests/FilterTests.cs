@@ -20,9 +20,9 @@ public class FilterTests
 	[Fact]
 	public void AverageKeepsTheLengthAndSmooths()
 	{
-		// Shrunk to 4 points (0, 0, 8/3, 0) and stretched back to 8.
-		double[] result = new AverageFilter(2).Process(new double[] { 0, 0, 0, 0, 8, 0, 0, 0 });
-		Near(new double[] { 0, 0, 0, 16 / 21.0, 40 / 21.0, 48 / 21.0, 24 / 21.0, 0 }, result);
+		// Each pair is averaged to 5, and 5 stretched back to 12 points stays 5.
+		double[] result = new AverageFilter(2).Process(new double[] { 0, 10, 0, 10, 0, 10, 0, 10, 0, 10, 0, 10 });
+		Near(new double[] { 5, 5, 5, 5, 5, 5, 5, 5, 5, 5, 5, 5 }, result);
 		Near(new double[] { 0, 0, 8, 0 }, new AverageFilter(1.0).Process(new double[] { 0, 0, 8, 0 }));
 	}
 
@@ -33,8 +33,9 @@ public class FilterTests
 		longer.setSource(new double[] { 0, 10, 20 });
 		Assert.Equal(5 / 3.0, longer.Process(), 12);
 		Near(new double[] { 0, 5, 10, 15, 20 }, longer.toDouble());
-		Near(new double[] { 0, 50 / 3.0, 110 / 3.0, 40 }, new DomainScaleFilter(4).Process(new double[] { 0, 10, 30, 40, 40 }));
-		Near(new double[] { 7 }, new DomainScaleFilter(1).Process(new double[] { 7, 9 }));
+		// A shrink averages the points each output point covers, so the mean stays 11/3.
+		Near(new double[] { 2, 6, 3 }, new DomainScaleFilter(3).Process(new double[] { 1, 3, 5, 7, 2, 4 }));
+		Near(new double[] { 8 }, new DomainScaleFilter(1).Process(new double[] { 7, 9 }));
 	}
 
 	[Fact]
@@ -100,7 +101,7 @@ public class FilterTests
 		double[] data = { 0, 0, 90, 10, 20, 30, 40, 50, 60 };
 		foreach (Filter f in chain)
 			data = f.Process(data);
-		Near(new double[] { 0, 20, 60 }, data);
+		Near(new double[] { 10 / 3.0, 70 / 3.0, 50 }, data);
 	}
 
 	[Fact]
