@@ -78,6 +78,9 @@ Public Class ControlTests
         status.Scalable = True
         Assert.Equal(10.0F, status.Title.Font.Size)
         Assert.Equal(5.0F, status.Desc.Font.Size)
+        ' After a resize the description starts under the title measured in its new font.
+        status.Size = New Size(320, 80)
+        Assert.Equal(status.Title.Bottom, status.Desc.Top)
         ' Neither font goes below 2 points.
         status.Size = New Size(8, 8)
         Assert.Equal({2.0F, 2.0F}, {status.Title.Font.Size, status.Desc.Font.Size})
@@ -131,10 +134,11 @@ Public Class ControlTests
     End Sub
 
     <Fact>
-    Public Sub ScopeDrawsItsTraceOnRefresh()
-        Dim scope As ASCScope = Host(New ASCScope With {.Size = New Size(200, 120)})
+    Public Sub ScopeDrawsItsGridAndTraceOnRefresh()
+        Dim scope As ASCScope = Host(New ASCScope With {.Size = New Size(200, 120), .xDivisions = 5, .yDivisions = 4})
+        ' A trace whose average is negative is centred all the same.
         For i As Integer = 0 To scope.xRange - 1
-            scope.addPoint(40 * Math.Sin(i / 10))
+            scope.addPoint(40 * Math.Sin(i / 10) - 30)
         Next
         scope.Refresh()
 
@@ -143,15 +147,19 @@ Public Class ControlTests
             g.CopyFromScreen(scope.PointToScreen(Point.Empty), Point.Empty, scope.Size)
         End Using
         ' Inside the two bevel rings the sine spans most rows, where a flat trace would cover one.
-        Dim oTraceRows As New HashSet(Of Integer), iGrid As Integer
+        Dim oTraceRows As New HashSet(Of Integer)
+        Dim iGridColumn(bm.Width - 1), iGridRow(bm.Height - 1) As Integer
         For iX As Integer = 2 To bm.Width - 3
             For iY As Integer = 2 To bm.Height - 3
                 Dim c As Color = bm.GetPixel(iX, iY)
                 If c.ToArgb = scope.PlotColor.ToArgb Then oTraceRows.Add(iY)
-                If c.ToArgb = scope.ForeColor.ToArgb Then iGrid += 1
+                If c.ToArgb = scope.ForeColor.ToArgb Then iGridColumn(iX) += 1 : iGridRow(iY) += 1
             Next
         Next
         Assert.True(oTraceRows.Count > 60, "rows with trace: " & oTraceRows.Count)
-        Assert.True(iGrid > 200, "grid pixels: " & iGrid)
+        Assert.InRange((oTraceRows.Min + oTraceRows.Max) / 2, 55, 65)
+        ' 5 columns and 4 rows of divisions: lines at x 40, 80, 120, 160 and y 30, 60, 90.
+        Assert.Equal({40, 80, 120, 160}, Enumerable.Range(0, bm.Width).Where(Function(iX) iGridColumn(iX) > bm.Height / 2))
+        Assert.Equal({30, 60, 90}, Enumerable.Range(0, bm.Height).Where(Function(iY) iGridRow(iY) > bm.Width / 2))
     End Sub
 End Class

@@ -179,17 +179,17 @@ Public Class ASCScope
 		pGrid = New Drawing.Pen(Me.ForeColor)
 
 		'Set The X (In Time) And Y (Data Range) Scales
-		dScaleY = Me.Height / imXDivisions
-		dScaleX = Me.Width / imYDivisions
+		dScaleY = Me.Height / imYDivisions
+		dScaleX = Me.Width / imXDivisions
 
 		'Draw The Horizontal Grid System
-		For im = 1 To (imXDivisions - 1)
+		For im = 1 To (imYDivisions - 1)
 			' Lines start at 1 so they do not cover the outer bevel column.
 			gView.DrawLine(pGrid, 1, CInt(dScaleY * im), Me.Width, CInt(dScaleY * im))
         Next
 
         'Draw The Vertical Grid System With The Draw Line Statement
-		For im = 1 To (imYDivisions - 1)
+		For im = 1 To (imXDivisions - 1)
 			gView.DrawLine(pGrid, CInt(dScaleX * im), 1, CInt(dScaleX * im), Me.Height)
         Next
 
@@ -263,7 +263,7 @@ Public Class ASCScope
 		dYScale = -(Me.Height - 4) / imYRange
 		' With Height 224 and yRange 100 the scale is -2.2. An average of 10 gives a base of 132,
 		' so a sample of 10 lands at 110, mid-height, and 60 reaches the top.
-		dBase = Math.Abs(dAvg * dYScale) + (Me.Height - 4) / 2
+		dBase = -dAvg * dYScale + (Me.Height - 4) / 2
 
 		'Draw the data points in the bitmap grid
 		For im = 0 To imXRange - 2

@@ -214,6 +214,14 @@ Public Class StatusBox
         End If
         fnTemp.Dispose()
 
+        Dim imHeight As Integer
+        ' Toggling AutoSize measures the label height for the current font before the
+        ' description is placed under it. Turning it off again lets the width be stretched to the
+        ' client width.
+        lblTitle.AutoSize = True
+        imHeight = lblTitle.Height
+        lblTitle.AutoSize = False
+        lblTitle.Height = imHeight
         lblTitle.Top = 0
 
         lblTitle.Left = 0
@@ -229,13 +237,6 @@ Public Class StatusBox
             txtDesc.Left = 0
         End If
 
-        Dim imHeight As Integer
-        ' Toggling AutoSize measures the label height for the current font. Turning it off again
-        ' lets the width be stretched to the client width.
-        lblTitle.AutoSize = True
-        imHeight = lblTitle.Height
-        lblTitle.AutoSize = False
-        lblTitle.Height = imHeight
         lblTitle.Width = ClientRectangle.Width
         txtDesc.Width = ClientRectangle.Width
         txtDesc.Height = Math.Abs(ClientRectangle.Height - txtDesc.Top)
