@@ -106,6 +106,11 @@ Public Class ControlTests
         Assert.Equal("answering", errors.textDesc)
         Assert.Equal(Color.DarkGreen, errors.Desc.BackColor)
         Assert.Equal(Color.Transparent, errors.Title.BackColor)
+
+        ' The pulse stops when the box is disposed while an error is asserted.
+        errors.errAssert("plc", "no answer")
+        errors.Dispose()
+        Assert.False(errors.errExists)
     End Sub
 
     <Fact>

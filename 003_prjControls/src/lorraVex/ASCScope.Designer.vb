@@ -8,6 +8,7 @@ Partial Class ASCScope
 			If Not (components Is Nothing) Then
 				components.Dispose()
 			End If
+			If Not bmBuffer Is Nothing Then bmBuffer.Dispose()
 		End If
 		MyBase.Dispose(Disposing)
 	End Sub

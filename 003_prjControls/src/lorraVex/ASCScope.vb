@@ -67,8 +67,8 @@ Public Class ASCScope
 			Return imXRange
 		End Get
 		Set(ByVal Value As Integer)
-			' Negative values are ignored and raise no event, but zero is accepted.
-			If Value < 0 Then
+			' Values below 1 are ignored and raise no event, since addPoint needs at least one slot.
+			If Value < 1 Then
 				'Do nothing
 			Else
 				imXRange = Value
