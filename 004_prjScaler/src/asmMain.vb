@@ -48,15 +48,17 @@ Public Module asmMain
         BitBlt(hDDC, 0, 0, iWidth, iHeight, hSDC, 0, 0, _
         &HCC0020)
 
+        ' Each handle goes back to the Graphics that issued it, before that Graphics is disposed
+        ' and before the bitmap is read, so the copied pixels are in it.
+        gfxScreenshot.ReleaseHdc(hSDC)
+        gfxImage.ReleaseHdc(hDDC)
+        gfxScreenshot.Dispose() : gfxImage.Dispose()
+
         'clone the bitmap cause we'dll be discarding it when we dipose of the graphic
         Dim bmOutput As Bitmap = CType(bmScreenshot.Clone(), Bitmap)
 
         'cleanup all of the used objects.
         bmScreenshot.Dispose()
-        ' Each handle goes back to the Graphics that issued it, before that Graphics is disposed.
-        gfxScreenshot.ReleaseHdc(hSDC)
-        gfxImage.ReleaseHdc(hDDC)
-        gfxScreenshot.Dispose() : gfxImage.Dispose()
 
         Return bmOutput 'return the object.
     End Function

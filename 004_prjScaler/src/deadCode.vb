@@ -36,7 +36,7 @@ Module deadCode
 
                         End If
                     Next
-                    If j = iNeighbors.Length Then
+                    If Not bDupNear Then
                         iLabel += 1
                         iCount(iColor(iX, iY) - 1) += 1
                         ' A new label is the colour times the number of regions of that colour so
@@ -86,7 +86,7 @@ Module deadCode
             iReturn(iCur) = iArray(iX, iY + 1)
             iCur += 1
         End If
-        ReDim Preserve iReturn(iCur)
+        ReDim Preserve iReturn(iCur - 1)
 
         Return iReturn
     End Function

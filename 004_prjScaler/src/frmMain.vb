@@ -158,11 +158,15 @@ Public Class frmMain
 
                 ' Radius of a circle with the region's area, e.g. a count of 314 gives about 10.
                 lIntensity = Sqrt(rsT.Count / 3.14159)
-                gfxColorMap.FillEllipse(New SolidBrush(Color.FromArgb(icRGB.R(0, 0), icRGB.G(0, 0), icRGB.B(0, 0))), _
-                    CInt(rsT.X - lIntensity), CInt(rsT.Y - lIntensity), CInt(lIntensity * 2), CInt(lIntensity * 2))
+                Using brRegion As New SolidBrush(Color.FromArgb(icRGB.R(0, 0), icRGB.G(0, 0), icRGB.B(0, 0)))
+                    gfxColorMap.FillEllipse(brRegion, _
+                        CInt(rsT.X - lIntensity), CInt(rsT.Y - lIntensity), CInt(lIntensity * 2), CInt(lIntensity * 2))
+                End Using
 
-                gfxColorMap.DrawEllipse(New Pen(Color.Black, 1), CInt(rsT.X - lIntensity), CInt(rsT.Y - lIntensity), _
-                    CInt(lIntensity * 2), CInt(lIntensity * 2))
+                Using pnRegion As New Pen(Color.Black, 1)
+                    gfxColorMap.DrawEllipse(pnRegion, CInt(rsT.X - lIntensity), CInt(rsT.Y - lIntensity), _
+                        CInt(lIntensity * 2), CInt(lIntensity * 2))
+                End Using
 
 
             End If

@@ -86,4 +86,10 @@ Public Class frmMainTests
             Assert.Contains("Median: (130.00, 65.00, 190.00)", sText)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub RegionizeJoinsANeighbourOfTheSameColour()
+        ' The second pixel takes the label of the first, its neighbour of the same colour.
+        Assert.Equal(New Integer(,) {{1, 1}}, deadCode.Regionize(3, New Integer(,) {{1, 1}}))
+    End Sub
 End Class
