@@ -129,28 +129,37 @@ Public Class IntensityMap
         Return cRegions
     End Function
 
-    ' Label every connected pixel of the given color and accumulate its data
+    ' Label every connected pixel of the given color and accumulate its data. The pixels still to
+    ' visit wait on a stack of their own, so a large region cannot overflow the call stack; they
+    ' are taken in the same order as a recursive fill would take them.
     Protected Sub FloodFill(ByRef rCur As Region, ByRef iImage(,) As Int32, ByRef dIntensity(,) As Double, ByVal iColor As Int32, ByVal iLabel As Int32, ByVal X As Int32, ByVal Y As Int32)
-        If X > -1 And X < iImage.GetLength(0) And Y > -1 And Y < iImage.GetLength(1) Then
-            If iImage(X, Y) = iColor Then
-                ' Relabel before recursing so this pixel no longer equals iColor and is never
-                ' counted twice.
-                iImage(X, Y) = iLabel
-                rCur.X += X * dIntensity(X, Y)
-                rCur.Y += Y * dIntensity(X, Y)
-                rCur.Strength += dIntensity(X, Y)
-                rCur.Count += 1
-                ' Strict comparison keeps the first pixel visited when intensities tie.
-                If rCur.hiStrength < dIntensity(X, Y) Then
-                    rCur.hiX = X
-                    rCur.hiY = Y
-                    rCur.hiStrength = dIntensity(X, Y)
+        Dim stPending As New Stack(Of Point), ptCur As Point
+        stPending.Push(New Point(X, Y))
+        While stPending.Count > 0
+            ptCur = stPending.Pop()
+            X = ptCur.X : Y = ptCur.Y
+            If X > -1 And X < iImage.GetLength(0) And Y > -1 And Y < iImage.GetLength(1) Then
+                If iImage(X, Y) = iColor Then
+                    ' Relabel before the neighbours are queued so this pixel no longer equals
+                    ' iColor and is never counted twice.
+                    iImage(X, Y) = iLabel
+                    rCur.X += X * dIntensity(X, Y)
+                    rCur.Y += Y * dIntensity(X, Y)
+                    rCur.Strength += dIntensity(X, Y)
+                    rCur.Count += 1
+                    ' Strict comparison keeps the first pixel visited when intensities tie.
+                    If rCur.hiStrength < dIntensity(X, Y) Then
+                        rCur.hiX = X
+                        rCur.hiY = Y
+                        rCur.hiStrength = dIntensity(X, Y)
+                    End If
+                    ' Pushed in reverse, so X + 1 is visited first and Y - 1 last.
+                    stPending.Push(New Point(X, Y - 1))
+                    stPending.Push(New Point(X - 1, Y))
+                    stPending.Push(New Point(X, Y + 1))
+                    stPending.Push(New Point(X + 1, Y))
                 End If
-                FloodFill(rCur, iImage, dIntensity, iColor, iLabel, X + 1, Y)
-                FloodFill(rCur, iImage, dIntensity, iColor, iLabel, X, Y + 1)
-                FloodFill(rCur, iImage, dIntensity, iColor, iLabel, X - 1, Y)
-                FloodFill(rCur, iImage, dIntensity, iColor, iLabel, X, Y - 1)
             End If
-        End If
+        End While
     End Sub
 End Class

@@ -74,7 +74,7 @@ Public Class Segmenter
             dRet(iCount) = dArray(CInt(iX), CInt(iY + 1))
             iCount += 1
         End If
-        ReDim Preserve dRet(iCount)
+        ReDim Preserve dRet(iCount - 1)
         Return dRet
     End Function
 

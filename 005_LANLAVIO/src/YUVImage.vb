@@ -29,12 +29,13 @@ Public Class YUVImage
 
         For X = 0 To Width - 1
             For Y = 0 To Height - 1
-                ' U and V are stored with 128 as zero, so each is re-centred before scaling.
+                ' The inverse of RGBImage.ToYUV: Y runs from 16 to 235 and U and V are stored with
+                ' 128 as zero, so each is re-centred and scaled back to the full range.
                 ' Constrain clamps each channel to 0..255, so out-of-gamut combinations saturate
                 ' rather than wrap.
-                rgbImage.R(X, Y) = Constrain(Me.Y(X, Y) + (1.4075 * (Me.V(X, Y) - 128)))
-                rgbImage.G(X, Y) = Constrain(Me.Y(X, Y) - (0.3455 * (Me.U(X, Y) - 128)) - (0.7169 * (Me.V(X, Y) - 128)))
-                rgbImage.B(X, Y) = Constrain(Me.Y(X, Y) + (1.779 * (Me.U(X, Y) - 128)))
+                rgbImage.R(X, Y) = Constrain(1.164 * (Me.Y(X, Y) - 16) + (1.596 * (Me.V(X, Y) - 128)))
+                rgbImage.G(X, Y) = Constrain(1.164 * (Me.Y(X, Y) - 16) - (0.391 * (Me.U(X, Y) - 128)) - (0.813 * (Me.V(X, Y) - 128)))
+                rgbImage.B(X, Y) = Constrain(1.164 * (Me.Y(X, Y) - 16) + (2.018 * (Me.U(X, Y) - 128)))
             Next Y
         Next X
 

@@ -82,6 +82,16 @@ Public Class IntensityMapTests
         Assert.Equal(11 / 3, rRight.X, 12)
         ' Each region keeps its own label: colour plus the colour count times its number.
         Assert.Equal({3, 5, 4}, {iColor(0, 0), iColor(4, 1), iColor(3, 2)})
+
+        ' A region far larger than a recursive fill's call stack allows is filled whole.
+        Dim iLarge(,) As Integer = New Integer(499, 499) {}
+        For iX As Integer = 0 To 499
+            For iY As Integer = 0 To 499
+                iLarge(iX, iY) = 1
+            Next
+        Next
+        cRegions = New IntensityMap(500, 500).Regionalize(1, iLarge, New Double(499, 499) {})
+        Assert.Equal(250000, CType(cRegions(1), LANLAVIO.Region).Count)
     End Sub
 End Class
 
@@ -109,6 +119,9 @@ Public Class SegmenterTests
         Assert.Equal(1 / 3, rA.Y, 12)
         Assert.Equal({2, 2}, {rB.Color, rB.Count})
         Assert.Equal(2.0, rB.X, 12)
+
+        ' A corner pixel has only its two neighbours, x + 1 then y + 1.
+        Assert.Equal({3.0, 2.0}, Segmenter.getNeighbors({{1, 2}, {3, 4}}, 0, 0))
     End Sub
 
     <Fact>

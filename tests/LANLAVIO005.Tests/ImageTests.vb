@@ -15,7 +15,7 @@ Public Class ImageTests
         Assert.Equal({130, 65, 190}, {yuv.Y(1, 0), yuv.U(1, 0), yuv.V(1, 0)})
 
         Dim back As Bitmap = yuv.ToRGB.ToBitmap
-        Assert.Equal(Color.FromArgb(235, 235, 235).ToArgb, back.GetPixel(0, 0).ToArgb)
+        Assert.Equal(Color.White.ToArgb, back.GetPixel(0, 0).ToArgb)
         Assert.Equal(0.0, rgb.Intensity(0, 0))
     End Sub
 
@@ -25,8 +25,8 @@ Public Class ImageTests
         yuv.Y(0, 0) = 255 : yuv.U(0, 0) = 255 : yuv.V(0, 0) = 255
         yuv.Y(1, 0) = 0 : yuv.U(1, 0) = 0 : yuv.V(1, 0) = 0
         Dim rgb As RGBImage = yuv.ToRGB
-        Assert.Equal({255, 120, 255}, {rgb.R(0, 0), rgb.G(0, 0), rgb.B(0, 0)})
-        Assert.Equal({0, 136, 0}, {rgb.R(1, 0), rgb.G(1, 0), rgb.B(1, 0)})
+        Assert.Equal({255, 125, 255}, {rgb.R(0, 0), rgb.G(0, 0), rgb.B(0, 0)})
+        Assert.Equal({0, 135, 0}, {rgb.R(1, 0), rgb.G(1, 0), rgb.B(1, 0)})
 
         Assert.Equal(CByte(255), ColorImage.Constrain(300))
         Assert.Equal(CByte(0), ColorImage.Constrain(-4))
