@@ -50,6 +50,17 @@ Public Class daqBoardTests
     End Sub
 
     <Fact>
+    Public Sub GetPointReadsEveryChannelOfAWideScan()
+        ' Of 34 scanned channels, the 33 samples before the index would miss channel 1.
+        daq.outputVoltage(1, 77)
+        daq.scanCreateBuffer(68)
+        daq.scanStart(0, 33, 1000, MccDaq.ScanOptions.Background)
+        Assert.Equal(77, daq.getPoint(1))
+        Assert.True(daq.scanRunning())
+        Assert.Empty(rec.Asserted)
+    End Sub
+
+    <Fact>
     Public Sub AScanOfUnevenSamplesIsReportedAndHalts()
         daq.scanCreateBuffer(10)
         daq.scanStart(0, 2, 1000, MccDaq.ScanOptions.Background)

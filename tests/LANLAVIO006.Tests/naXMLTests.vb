@@ -39,6 +39,17 @@ Public Class DocumentTests
     End Sub
 
     <Fact>
+    Public Sub CommentsInAFileArePassedOver()
+        Dim sFile As String = Path.GetTempFileName()
+        File.WriteAllText(sFile, "<document id=""s""><!-- set by hand --><parameter id=""gain""><!-- volts --><value>2.5</value></parameter></document>")
+        Dim doc As New Document
+        doc.Handlers.Add(New Recorder)
+        doc.xmlLoad(sFile)
+        File.Delete(sFile)
+        Assert.Equal(2.5, doc("gain").ToDouble())
+    End Sub
+
+    <Fact>
     Public Sub LoadFailuresGoToTheHandlersOrAreThrown()
         Dim sFile As String = Path.GetTempFileName()
         File.WriteAllText(sFile, "<document><parameter id=""a""></document>")

@@ -65,9 +65,10 @@ Public Class daqBoard
                 If iChannel < imStart Or iChannel >= (imStart + imChannels) Then
                     Throw New System.OverflowException("A background scan is running between channels " & imStart & " and " & (imStart + imChannels - 1) & ". A single request from channel " & iChannel & " cannot be completed")
                 End If
-                ' Takes the 33 samples ending at the board's current index and returns the first
-                ' one for this channel; a negative start wraps to the buffer's end.
-                iBuffer = scanInterpret(iChannel, iCenter - 32, iCenter)
+                ' Takes the 33 samples ending at the board's current index, or one sample per
+                ' channel where more channels are scanned, and returns the first one for this
+                ' channel; a negative start wraps to the buffer's end.
+                iBuffer = scanInterpret(iChannel, iCenter - Math.Max(32, imChannels - 1), iCenter)
                 getPoint = iBuffer(0)
             Else
                 Dim eStatus As ErrorInfo = omBoard.AIn(iChannel, MccDaq.Range.Bip10Volts, iData)
@@ -294,7 +295,6 @@ Public Class daqBoard
     End Sub
 
     Sub New(ByVal iBoard As Integer)
-        Board = iBoard
         Try
             Dim fRevision As Single = 5.41
             MccDaq.MccService.DeclareRevision(fRevision)
@@ -303,6 +303,9 @@ Public Class daqBoard
             Handlers.errAssert("daqBoard", "Visual Basic runtime error: " & eX.Message)
             eHalt()
         End Try
+        ' Made once errors come back as codes. A new object has no scan or buffer of its own, so
+        ' the Board setter's halt, which would stop board 0, is not needed.
+        omBoard = New MccDaq.MccBoard(iBoard)
     End Sub
 End Class
 

@@ -126,7 +126,7 @@ Public Class Array : Inherits LANLAVIO.naXML.xmlTangible : Implements IEnumerabl
         MyBase.xmlRead(oNode)
         ' Unknown element names are skipped. Known ones need an "id" attribute, and an id already
         ' present makes Add throw.
-        For Each eNode In oNode.ChildNodes
+        For Each eNode In oNode.SelectNodes("*")
             sType = eNode.Name.ToLower
             If memberIsValid(sType) Then
                 xSub = Create(eNode.Attributes.GetNamedItem("id").Value, sType)

@@ -76,10 +76,10 @@ Namespace naXML
             ' GetNamedItem returns Nothing for a missing attribute, so an element without an id
             ' throws here.
             ID = oNode.Attributes.GetNamedItem("id").Value
-            ' Each child node is cast to XmlElement, so a comment or text child throws
-            ' InvalidCastException. Names match case-insensitively, and the last matching element
+            ' Only child elements are read, here and in every xmlRead, so comments and text between
+            ' them are passed over. Names match case-insensitively, and the last matching element
             ' wins.
-            For Each oRead As XmlElement In oNode.ChildNodes
+            For Each oRead As XmlElement In oNode.SelectNodes("*")
                 Select Case oRead.Name.ToLower
                     Case "tag" : Tag = oRead.InnerText
                 End Select
@@ -145,7 +145,7 @@ Namespace naXML
                 If .GetNamedItem("visible") IsNot Nothing Then Visible = CBool(.GetNamedItem("visible").Value)
                 If .GetNamedItem("enabled") IsNot Nothing Then Enabled = CBool(.GetNamedItem("enabled").Value)
             End With
-            For Each oRead As XmlElement In oNode.ChildNodes
+            For Each oRead As XmlElement In oNode.SelectNodes("*")
                 Select Case oRead.Name.ToLower
                     Case "text" : Text = oRead.InnerText
                 End Select
@@ -310,7 +310,7 @@ Namespace naXML
             ' children are read. Enabled and Visible go through the overriding setters in the base
             ' read, so those events can fire while loading.
             MyBase.xmlRead(oNode) : Dim smRead As String
-            For Each oRead As XmlElement In oNode.ChildNodes
+            For Each oRead As XmlElement In oNode.SelectNodes("*")
                 smRead = oRead.Name.ToLower
                 Select Case smRead
                     ' CDate parses with the current culture, so a file written under another
@@ -491,7 +491,7 @@ Namespace naXML
         Public Overloads Overrides Sub xmlRead(ByRef oNode As System.Xml.XmlElement)
             MyBase.xmlRead(oNode)
             Dim smType As String
-            For Each oRead As XmlElement In oNode.ChildNodes
+            For Each oRead As XmlElement In oNode.SelectNodes("*")
                 Select Case oRead.Name.ToLower
                     Case XML_CHILD_NODE
                         ' The id is matched case-insensitively. A parameter child without an id
@@ -608,6 +608,8 @@ Namespace naXML
                         ": " & xmlEx.Message)
             Catch Ex As Exception
                 Handlers.errAssert(XML_ROOT_NODE, "Visual Basic runtime error: " & Ex.Message)
+            Finally
+                If Not inReader Is Nothing Then inReader.Close()
             End Try
         End Sub
         ''' <summary>
@@ -632,7 +634,7 @@ Namespace naXML
                 MyBase.Text = MyBase.Text & " by application " & anAsmName.Name
                 MyBase.Text = MyBase.Text & " v" & _
                                         anVersion.Major() & "." & anVersion.Minor & "." & _
-                                            anVersion.Revision & "." & anVersion.Build
+                                            anVersion.Build & "." & anVersion.Revision
                 ' The element is built from xmBase but never appended to it; it is written
                 ' straight to the file. WriteStartDocument(False) marks the declaration
                 ' standalone="no".
@@ -648,6 +650,8 @@ Namespace naXML
                         ": " & xmlEx.Message)
             Catch myEx As Exception
                 Handlers.errAssert(XML_ROOT_NODE, "Visual Basic runtime error: " & myEx.Message)
+            Finally
+                If Not xwWriter Is Nothing AndAlso xwWriter.WriteState <> WriteState.Closed Then xwWriter.Close()
             End Try
         End Sub
 #End Region
