@@ -38,6 +38,8 @@ public class MatrixTests
 		for (int i = 0; i < 3; i++)
 			for (int j = 0; j < 3; j++)
 				Assert.Equal(i == j ? 1.0 : 0.0, product[i, j], 12);
+		// A 1x1 matrix has the one cofactor 1, so its inverse is the reciprocal.
+		Assert.True(new Matrix(1, 1, 4).Inverse() == new Matrix(1, 1, 0.25));
 	}
 
 	[Fact]
@@ -62,7 +64,6 @@ public class MatrixTests
 		Assert.Throws<IndexOutOfRangeException>(() => wide * square);
 		Assert.Throws<ArgumentOutOfRangeException>(() => wide.Determinant());
 		Assert.Throws<ArgumentOutOfRangeException>(() => wide.Cofactor());
-		Assert.Throws<ArgumentOutOfRangeException>(() => new Matrix(1, 1, 3).Cofactor());
 		// All ones is singular.
 		Assert.Throws<ArgumentOutOfRangeException>(() => square.Inverse());
 	}
@@ -78,5 +79,7 @@ public class MatrixTests
 		Assert.True(a != b);
 		Assert.Equal(1.0, a[1, 1]);
 		Assert.False(a.Equals(new Matrix(2, 3, 1)));
+		Assert.False(a.Equals(null) || a.Equals("a") || a == null);
+		Assert.True(a != null && (Matrix)null == null);
 	}
 }

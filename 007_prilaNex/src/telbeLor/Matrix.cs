@@ -313,16 +313,16 @@ namespace telbeLor
 
 		public static bool operator ==(Matrix oA, Matrix oB)
 		{
-			// A null left operand throws here, and so does a null right one, inside Equals.
-			return oA.Equals(oB);
+			// Two nulls are equal and one null is unequal; otherwise Equals compares the entries.
+			return object.Equals(oA, oB);
 		}
 
 		public override bool Equals(object oA)
 		{
 			int i, j;
-			// The direct cast throws InvalidCastException when the argument is not a Matrix.
-			Matrix oC = (Matrix)oA;
-			if (oC.Rows != this.Rows || oC.Cols != this.Cols)
+			// Null or anything other than a Matrix is unequal.
+			Matrix oC = oA as Matrix;
+			if ((object)oC == null || oC.Rows != this.Rows || oC.Cols != this.Cols)
 				return false;
 			else
 			{
@@ -337,7 +337,7 @@ namespace telbeLor
 
 		public static bool operator !=(Matrix oA, Matrix oB)
 		{
-			return !oA.Equals(oB);
+			return !object.Equals(oA, oB);
 		}
 
 		public override int GetHashCode()
@@ -408,8 +408,10 @@ namespace telbeLor
 		public static Matrix Multiply(Matrix oA, Matrix oB)
 		{
 			int i, j, k;
-			// There is no check that oA.Cols equals oB.Rows; a mismatch shows up only as an index
-			// error caught below, or passes silently when oA has fewer columns.
+			// Each column of oA must meet a row of oB; any other pair is refused like an index error.
+			if (oA.Cols != oB.Rows)
+				throw new IndexOutOfRangeException("The provided matrices cannot be multipled " +
+					"successfully");
 			Matrix oC = new Matrix(oA.Rows, oB.Cols);
 			try
 			{
@@ -509,9 +511,11 @@ namespace telbeLor
 			if (M != N)
 				throw new ArgumentOutOfRangeException("To return a cofactor matrix, matrix " +
 					"must be square");
-			// Minors of a 1x1 matrix would be 0x0, so at least 2x2 is required.
-			if (M < 2)
-				throw new ArgumentOutOfRangeException("Matrix must be at least 2x2 to calculate " +
+			// The minor of a 1x1 matrix is 0x0, whose determinant is 1, so its one cofactor is 1.
+			if (M == 1)
+				return Identity(1, 1);
+			if (M < 1)
+				throw new ArgumentOutOfRangeException("Matrix must be at least 1x1 to calculate " +
 					"cofactors");
 
 			for (i = 0; i < M; i++)
