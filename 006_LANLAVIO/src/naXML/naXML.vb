@@ -585,7 +585,7 @@ Namespace naXML
         ''' reference.</param>
         Public Sub xmlLoad(ByVal sFilename As String)
             Dim smXml As String
-            Dim inReader As System.IO.StreamReader
+            Dim inReader As System.IO.StreamReader = Nothing
             Try
                 inReader = New System.IO.StreamReader(sFilename)
                 smXml = inReader.ReadToEnd
@@ -620,7 +620,7 @@ Namespace naXML
         Public Sub xmlSave(ByVal sFilename As String)
             Dim anAsmName As System.Reflection.AssemblyName
             Dim anVersion As System.Version
-            Dim xwWriter As XmlTextWriter
+            Dim xwWriter As XmlTextWriter = Nothing
             Try
                 ' Update current assembly info for later inlcusion in object text
                 anAsmName = System.Reflection.Assembly.GetExecutingAssembly.GetName
