@@ -319,10 +319,8 @@ namespace ASABTCPLib
 		/// </summary>
 		void Init()
 		{
-			UCOMIConnectionPoint tmp = null;
-			Guid g = new Guid(new byte[] { 0x7, 0xa3, 0x57, 0x86, 0x3, 0xca, 0xd4, 0x11, 0x80, 0xda, 0x0, 0x50, 0xda, 0x2c, 0xca, 0x1a });
-			m_ConnectionPointContainer.FindConnectionPoint(ref g, out tmp);
-			m_ConnectionPoint = (UCOMIConnectionPoint)tmp;
+			Guid g = typeof(_DAsabtcpEvents).GUID;
+			m_ConnectionPointContainer.FindConnectionPoint(ref g, out m_ConnectionPoint);
 			m_aEventSinkHelpers = new ArrayList();
 		}
 	
