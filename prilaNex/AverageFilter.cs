@@ -55,7 +55,7 @@ namespace prilaNex
             DomainScaleFilter dsf = new DomainScaleFilter();		//Using DomainScale to accomplish this
             DomainScaleFilter dsf2 = new DomainScaleFilter(dmSrc.Length);
             // The integer cast truncates: 10 values at ratio 3.0 give a domain of 3, not 3.33.
-            int iDomainValue = (int)((double)dmSrc.Length / Ratio);	//calculate the domain we need to end up with
+            int iDomainValue = (int)(dmSrc.Length / Ratio);	//calculate the domain we need to end up with
             dsf.Domain = iDomainValue;
             // The first pass resizes to the reduced domain and the second stretches it back to the
             // original length, so the output keeps the input's size but loses detail.

@@ -10,11 +10,11 @@ namespace prilaNex
     /// </summary>
     public class FFTFilter : Filter
     {
-        #region DLL Definitions
+        #region Constants
         /// <summary>
         /// One full turn in radians, the angle step of FFT.
         /// </summary>
-        private const double cAngle = 6.2831853071795862000; //= 2.0*Math.PI
+        private const double cAngle = 2.0 * Math.PI;
         #endregion
         #region Properties
         

@@ -36,7 +36,6 @@ namespace prilaNex
         public override double Process()
         {
             double[] dmSrc_r, dmSrc_i;
-            int iLength = dmSrc.Length;
 
             // FFT, inherited from FFTFilter, splits the spectrum into real and imaginary arrays.
             FFT(dmSrc, out dmSrc_r, out dmSrc_i);
@@ -61,7 +60,6 @@ namespace prilaNex
             double* pReal, pReal2, pImag, pImag2, pOut;
             int i;
             int iL = dReal.Length;
-            int iM;
 
             // For 8 inputs the output has 8/2+1 = 5 bins, from DC up to the Nyquist bin.
             dOut = new double[(iL / 2) + 1];	//Only need 1/2 of FFT magnitude

@@ -84,7 +84,7 @@ namespace prilaNex
 							dmTemp[j] = *pS++;				//Load the window values into the temp array
 			
 						// Sorting a copy keeps the source intact for the windows that overlap.
-						telbeLor.Basic.QuickSort(dmTemp);
+						Basic.QuickSort(dmTemp);
 						*pQ++ = dmTemp[iHalf];			//Output is set to medianed i position
 					}
 				}

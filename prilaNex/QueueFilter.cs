@@ -41,8 +41,6 @@ namespace prilaNex
 			// A sliding mean gives Length-Window+1 outputs, so 10 inputs and Window 3 give 8
 			// outputs.
 			double[] dmOut = new double[dmSrc.Length - Window + 1];
-			// Integer division makes this 0, and the value is never used.
-			double dRatio = (dmSrc.Length - Window - 1) / dmSrc.Length;
 			int i, j;
 
 			fixed(double *pSrc = &dmSrc[0])

@@ -49,7 +49,7 @@ namespace prilaNex
 			double dTime = 0.0;
 			double dArgument;
 			// dStep maps the indices onto -1..1; a single sample divides by zero.
-			double dStep = (double)1 / (double)(dmSrc.Length - 1) * 2.0;
+			double dStep = 1.0 / (dmSrc.Length - 1) * 2.0;
 			double dAvg = telbeLor.Basic.Average(dmSrc);
 
 			fixed(double *pA = &dmSrc[0])
