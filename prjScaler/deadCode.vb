@@ -1,6 +1,5 @@
 Imports LANLAVIO
 Imports telbeLor.Basic
-Imports nfIM.Basic
 Module deadCode
 
     ''' <summary>
@@ -16,7 +15,6 @@ Module deadCode
         Dim cDup As New Collection
         Dim iCount(iMaxColor - 1) As Integer
         Dim iNeighbors() As Integer
-        Dim pntX As Point
         Dim iReturn(,) As Integer
 
         ' Output has the same dimensions as iColor, and zero pixels stay 0.

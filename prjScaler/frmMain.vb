@@ -1,7 +1,6 @@
 Imports System.Math
 Imports LANLAVIO
 Imports telbeLor.Basic
-Imports nfIM.Basic
 
 
 Public Class frmMain
@@ -157,7 +156,7 @@ Public Class frmMain
                 icRGB.B(0, 0) = ColorImage.Translate(CByte(icRGB.B(0, 0)), lIntensity * 255)
 
                 ' Radius of a circle with the region's area, e.g. a count of 314 gives about 10.
-                lIntensity = Sqrt(rsT.Count / 3.14159)
+                lIntensity = Sqrt(rsT.Count / PI)
                 Using brRegion As New SolidBrush(Color.FromArgb(icRGB.R(0, 0), icRGB.G(0, 0), icRGB.B(0, 0)))
                     gfxColorMap.FillEllipse(brRegion, _
                         CInt(rsT.X - lIntensity), CInt(rsT.Y - lIntensity), CInt(lIntensity * 2), CInt(lIntensity * 2))
@@ -198,23 +197,16 @@ Public Class frmMain
     Function sortRegions(ByRef oSrc As Collection) As Collection
         Dim tSRs As LANLAVIO.Region
         Dim rsMax As LANLAVIO.Region
-        Dim c, cMax As Integer
         Dim oReturn As New Collection
-
-        rsMax = New LANLAVIO.Region(0)
 
         While oSrc.Count <> oReturn.Count
 
             rsMax = New LANLAVIO.Region(0)
-            rsMax.Count = 0
-            c = 1
 
             For Each tSRs In oSrc
                 If tSRs.Count > rsMax.Count And Not tSRs.Marked Then
                     rsMax = tSRs
-                    cMax = c
                 End If
-                c += 1
             Next
             oReturn.Add(rsMax)
             rsMax.Marked = True
