@@ -162,7 +162,7 @@ Imports LANLAVIO
       Dim sVer As String = Space(255)
       Dim iDriver As Integer = 0
       Dim sCleanName As String
-      Dim iCounter, iPos As Integer
+      Dim iCounter As Integer
       Dim oDevices As New Hashtable()
 
       'Get the name, and version of each device
@@ -263,16 +263,16 @@ Imports LANLAVIO
    '+---------------------------------------------------------------------------
    Public Function ToBitmap() As Bitmap
       Dim nWidth As Integer
-      Dim nHeigth As Integer
+      Dim nHeight As Integer
       Dim Temp As Bitmap
       Dim GFX As Graphics
       Dim hDC As IntPtr
 
       '  Find the picture height, width, and create an empty Bitmap
       nWidth = Me.Width
-      nHeigth = Me.Height
+      nHeight = Me.Height
       GFX = Me.CreateGraphics
-      Temp = New Bitmap(nWidth, nHeigth, GFX)
+      Temp = New Bitmap(nWidth, nHeight, GFX)
 
       '  Create a graphics object from the blank bitmap
       Dim canvas As Graphics = Graphics.FromImage(Temp)
@@ -282,7 +282,7 @@ Imports LANLAVIO
       ' Copies whatever is drawn on screen in the control's area, including the capture child
       ' window. The result therefore depends on the image being visible, which is what the timer
       ' check relies on.
-      BitBlt(hDC, 0, 0, nWidth, nHeigth, hdcParam2, 0, 0, SRCCOPY)
+      BitBlt(hDC, 0, 0, nWidth, nHeight, hdcParam2, 0, 0, SRCCOPY)
       ' The caller owns the returned clone and must dispose it. The timer handler does this on
       ' every exit path.
       Dim Final As Bitmap = CType(Temp.Clone, Bitmap)
@@ -690,7 +690,7 @@ Imports LANLAVIO
          If Active Then Handlers.State.Change(ID, selreLin.State.Nominal, Color.DarkGreen, "Camera is active and transmitting images.")
       End If
    End Sub
-   Private Sub pctCamera_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pctAVI.Click
+   Private Sub pctAVI_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pctAVI.Click
       If Active Then
          Disconnect()
       Else
