@@ -45,7 +45,7 @@ Public Class FuzzyColor
         ' This is the Euclidean distance in U-V, scored by a Gaussian centred on zero.
         dDist = Math.Sqrt((U.Value - dU) ^ 2 + (V.Value - dV) ^ 2)
         fzzy = New FuzzyDouble(0, Deviation)
-        dProb += 1 * fzzy.Probability(dDist)
+        dProb += fzzy.Probability(dDist)
 
         Return dProb
     End Function

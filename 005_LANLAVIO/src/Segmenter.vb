@@ -57,7 +57,7 @@ Public Class Segmenter
     ''' </summary>
     Public Shared Function getNeighbors(ByVal dArray(,) As Double, ByVal iX As Double, ByVal iY As Double) As Double()
         Dim iCount As Integer = 0
-        Dim dRet((3)) As Double
+        Dim dRet(3) As Double
         If iX > 0 Then
             dRet(iCount) = dArray(CInt(iX - 1), CInt(iY))
             iCount += 1
